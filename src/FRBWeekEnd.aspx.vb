@@ -31,7 +31,6 @@ Public Class FRBWeekEnd
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Put user code to initialize the page here
-        Debugger.Launch()
         ' The examiner name and week list are built only on the first request.
         If Not IsPostBack Then
             If Len(Session("USERID")) > 0 Then
@@ -109,7 +108,6 @@ Public Class FRBWeekEnd
         Dim EndDte As Date
 
 
-        Debugger.Launch()
         GetBillingPeriods(ds)
         ' The blank first entry means no week is chosen until the user picks one.
         ddlWeekEnd.Items.Add(String.Empty)
