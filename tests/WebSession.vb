@@ -61,6 +61,17 @@ Public Class WebSession
         Return Regex.Match(Html, "<[^>]*\bid=""" & id & """[^>]*>").Value
     End Function
 
+    ''' <summary>
+    ''' The data rows of a grid, header row left out: each cell's decoded, trimmed text, or the name
+    ''' of the button in it.
+    ''' </summary>
+    Public Function Rows(ByVal id As String) As List(Of String())
+        Dim table As String = Regex.Match(Html, "<table[^>]*\bid=""" & id & """[^>]*>(.*?)</table>", RegexOptions.Singleline).Groups(1).Value
+        Return Regex.Matches(table, "<tr>(.*?)</tr>", RegexOptions.Singleline).Cast(Of Match).Skip(1).Select(
+            Function(row) Regex.Matches(row.Groups(1).Value, "<td>(.*?)</td>", RegexOptions.Singleline).Cast(Of Match).Select(
+                Function(cell) If(Attr(cell.Groups(1).Value, "name"), WebUtility.HtmlDecode(Regex.Replace(cell.Groups(1).Value, "<[^>]*>", "")).Trim())).ToArray()).ToList()
+    End Function
+
     Public Shared Function Attr(ByVal tag As String, ByVal name As String) As String
         Dim m As Match = Regex.Match(tag, "\s" & name & "=""([^""]*)""")
         Return If(m.Success, WebUtility.HtmlDecode(m.Groups(1).Value), Nothing)
