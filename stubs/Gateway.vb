@@ -1,7 +1,6 @@
 ' Stand-in for the ODI Gateway sign-in, which can't be had here. Given a user id it signs the user
 ' in as the gateway does, by setting Session("USERID"), and sends them on to the week-ending page;
 ' without one it shows a one-box form asking for it. There is no password and no check.
-Imports System.Web.SessionState
 
 Namespace FREBill
 

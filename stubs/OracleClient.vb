@@ -1,10 +1,6 @@
 ' Stand-in for System.Data.OracleClient, which needs an Oracle server and Oracle's native client,
 ' neither to be had here. It holds only the members FREBill calls and hands every call on to
 ' PostgreSQL through Npgsql; stubs/oitshare.sql holds the database it talks to.
-Imports System.Collections.Generic
-Imports System.Text.RegularExpressions
-Imports Npgsql
-Imports NpgsqlTypes
 
 Namespace System.Data.OracleClient
 

@@ -1,7 +1,3 @@
-Imports System.Globalization
-Imports System.Text.RegularExpressions
-Imports Xunit
-
 ''' <summary>
 ''' The time summary page through the served site. Each test works in a week of its own, so that
 ''' the rows one test saves don't show in another's grids.

@@ -1,8 +1,3 @@
-Imports System.IO
-Imports System.Net
-Imports System.Text
-Imports System.Text.RegularExpressions
-
 ''' <summary>
 ''' One visitor of the served site (run.sh test serves it and sets FREBILL_URL): it keeps the
 ''' session cookie, follows redirects, and posts a page's form back as a browser would.

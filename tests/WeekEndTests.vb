@@ -1,7 +1,3 @@
-Imports System.Globalization
-Imports System.Text.RegularExpressions
-Imports Xunit
-
 ''' <summary>
 ''' The default page, the sign-in stand-in, the week-ending page, the navigation bar and sign off,
 ''' through the served site. stubs/oitshare.sql seeds the directory and the billing periods.
