@@ -52,6 +52,8 @@ Public Class FRBWeekEnd
 
                 GetWeekends()
 
+            Else
+                Response.Redirect("~/SignOff.aspx")
             End If
         End If
 
@@ -64,6 +66,7 @@ Public Class FRBWeekEnd
     ''' </summary>
     Private Sub cmdSubmit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSubmit.Click
         Dim strWeekEnding As String
+        Session("FRBWeekEnding") = ddlWeekEnd.SelectedValue
         If Len(Session("FRBWeekEnding")) > 0 Then
             Server.Transfer("FRBTimeSummary.aspx", True)
         End If
@@ -108,7 +111,10 @@ Public Class FRBWeekEnd
         Dim EndDte As Date
 
 
-        GetBillingPeriods(ds)
+        If Not GetBillingPeriods(ds) Then
+            lblError.Text = "System Error. Error in retrieving week endings. Please try later."
+            Exit Sub
+        End If
         ' The blank first entry means no week is chosen until the user picks one.
         ddlWeekEnd.Items.Add(String.Empty)
         dt1 = ds.Tables(0)
