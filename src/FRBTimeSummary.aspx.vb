@@ -391,6 +391,8 @@ Partial Public Class FRBTimeSummary
         Catch ex As Exception
             clsFRBCommon.LogError(ex.ToString, Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString & "." & Reflection.MethodBase.GetCurrentMethod.Name, "")
             strCompanyName = String.Empty
+            lblError.Text = gSystemErrMsg
+            cmdBillable.Enabled = False
             Return False
         Finally
             If conn.State = ConnectionState.Open Then
@@ -474,6 +476,9 @@ Partial Public Class FRBTimeSummary
                 ' The NAIC number is locked while a selected row is being edited, so the save
                 ' looks up the same company and takes the update path in cmdBillable_Click.
                 txtNaicNum.Enabled = False
+                ' A failed lookup may have disabled the hour boxes and the save button; looking the
+                ' row's company up again enables them.
+                txtNaicNum_TextChanged(sender, e)
                 ' Hours show with one decimal place, so 8 reads 8.0. Travel uses the N format, two
                 ' decimals with group separators, so 1234.5 reads 1,234.50 under en-US.
                 txtBillSunReg.Text = CheckNullForDbl(drBillable.Item("SUN_REG_HRS"), "{0:0.0}")
@@ -932,9 +937,11 @@ Partial Public Class FRBTimeSummary
             ' Double.Parse follows the server culture, so the accepted decimal separator depends
             ' on it. A parse failure adds its message but does not stop the other checks.
             Try
-                If Len(txtBillSunReg.Text) > 0 Then
-                    Double.Parse(txtBillSunReg.Text)
-                End If
+                For Each txtHours As TextBox In New TextBox() {txtBillSunReg, txtBillSunOT, txtBillMonReg, txtBillMonOT, txtBillTueReg, txtBillTueOT, txtBillWedReg, txtBillWedOT, txtBillThuReg, txtBillThuOT, txtBillFriReg, txtBillFriOT, txtBillSatReg, txtBillSatOT, txtBillTravel}
+                    If Len(txtHours.Text) > 0 Then
+                        Double.Parse(txtHours.Text)
+                    End If
+                Next
             Catch ex As Exception
                 strMsg = strMsg & "Billable hours must be numeric.<br>"
             End Try
@@ -943,6 +950,15 @@ Partial Public Class FRBTimeSummary
             If Not (Len(ddlNonBillable.SelectedValue) > 0 And Len(txtNaicNum.Text) <= 0) Then
                 strMsg = strMsg & "Please select a Non-Billable Reason.<br>"
             End If
+            Try
+                For Each txtHours As TextBox In New TextBox() {txtNonBillSun, txtNonBillMon, txtNonBillTue, txtNonBillWed, txtNonBillThu, txtNonBillFri, txtNonBillSat, txtNonBillTravel}
+                    If Len(txtHours.Text) > 0 Then
+                        Double.Parse(txtHours.Text)
+                    End If
+                Next
+            Catch ex As Exception
+                strMsg = strMsg & "Non-Billable hours must be numeric.<br>"
+            End Try
         End If
 
         If Len(strMsg) > 0 Then

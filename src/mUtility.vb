@@ -174,8 +174,9 @@ Module mUtility
         msg.Subject = Subject & ", Server : " & strHost
         msg.Body = Body
         Try
-            Dim client As New SmtpClient(gMailServerAddress)
-            client.Send(msg)
+            Using client As New SmtpClient(gMailServerAddress)
+                client.Send(msg)
+            End Using
         Catch ex As SmtpException
             BasePage.WriteLog(ex.ToString(), "SendMail()")
         Catch ex As Exception
@@ -216,7 +217,7 @@ Module mUtility
         strError = strError & vbTab & "Data Values: " & strSql & vbCrLf
         strError = strError & "---------------------------------------------------------------------------------------" & vbCrLf
         'Save error to file
-        SaveTextFile(dir.AbsolutePath & "\GlobalError.log", strError, True)
+        SaveTextFile(dir.LocalPath & "\GlobalError.log", strError, True)
 
         strErrorHtml = strErrorHtml & "<html><body><table border='1'>"
         strErrorHtml = strErrorHtml & "<tr><td>" & "Date: " & Now & "</td></tr>"
