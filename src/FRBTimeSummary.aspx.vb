@@ -82,8 +82,9 @@ Partial Public Class FRBTimeSummary
         ddlNonBillable.DataValueField = "CODE"
         ddlNonBillable.DataSource = GetWebLookup("FR_EBILL_NCD", "")
         ddlNonBillable.DataBind()
-        ' GetWebLookup leaves its reader open; closing it releases the connection.
-        ddlNonBillable.DataSource.Close()
+        ' GetWebLookup leaves its reader open; closing it releases the connection. A failed lookup
+        ' returns Nothing.
+        If ddlNonBillable.DataSource IsNot Nothing Then ddlNonBillable.DataSource.Close()
         ' The blank item at index 0 means no reason. InitializeNonBillable selects it by value,
         ' and ValidateFields reads an empty SelectedValue as a billable entry, so both depend on
         ' this item being present.

@@ -27,6 +27,16 @@ Public Class TimeSummaryTests
         Next
         Dim reasons As String() = Regex.Matches(web.Text("ddlNonBillable"), "value=""([^""]*)""").Cast(Of Match).Select(Function(m) m.Groups(1).Value).ToArray()
         Assert.Equal({"", "ADM", "HOL", "SCK", "TRN", "VAC"}, reasons)
+
+        ' A failed reason lookup leaves the list with only its blank entry.
+        WeekEndTests.RunSql("ALTER FUNCTION web_lookup_pkg.get_web_lookup RENAME TO get_web_lookup_off")
+        Try
+            web.Get("/FRBTimeSummary.aspx")
+            Assert.Equal(Net.HttpStatusCode.OK, web.Status)
+            Assert.Equal("<option value=""""></option>", web.Text("ddlNonBillable").Trim())
+        Finally
+            WeekEndTests.RunSql("ALTER FUNCTION web_lookup_pkg.get_web_lookup_off RENAME TO get_web_lookup")
+        End Try
     End Sub
 
     <Fact>

@@ -14,7 +14,7 @@ Public Class WeekEndTests
     End Function
 
     ''' <summary>Runs one SQL statement in the site's database (the settings in src/Web.config).</summary>
-    Private Shared Sub RunSql(ByVal sql As String)
+    Public Shared Sub RunSql(ByVal sql As String)
         Dim psql As New Diagnostics.ProcessStartInfo("psql", "-h localhost -U frebill -d oitshare -v ON_ERROR_STOP=1 -qc """ & sql & """")
         psql.UseShellExecute = False
         psql.EnvironmentVariables("PGPASSWORD") = "frebill"
