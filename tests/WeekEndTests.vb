@@ -1,4 +1,4 @@
-' One test breaks the database read that every sign-in makes, so the tests run one at a time.
+' Two tests break a database procedure that the site reads (one on every sign-in), so the tests run one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
