@@ -289,7 +289,7 @@ Partial Public Class FRBTimeSummary
         txtNaicNum.BackColor = Drawing.Color.White
         GetCompanyName(txtNaicNum.Text, strCompanyName)
 
-        lblCompanyName.Text = strCompanyName.ToString
+        lblCompanyName.Text = strCompanyName
 
     End Sub
 

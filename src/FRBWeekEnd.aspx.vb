@@ -65,7 +65,6 @@ Public Class FRBWeekEnd
     ''' FRBTimeSummary.aspx.
     ''' </summary>
     Private Sub cmdSubmit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSubmit.Click
-        Dim strWeekEnding As String
         Session("FRBWeekEnding") = ddlWeekEnd.SelectedValue
         If Len(Session("FRBWeekEnding")) > 0 Then
             Server.Transfer("FRBTimeSummary.aspx", True)
@@ -78,9 +77,6 @@ Public Class FRBWeekEnd
     ''' lookup leaves a name in strExaminerName.
     ''' </summary>
     Private Function GetExaminerName(ByVal strUserID As String, ByRef strExaminerName As String) As Boolean
-        Dim sSql As String
-        Dim dRead As System.Data.OracleClient.OracleDataReader
-        Dim cn As System.Data.OracleClient.OracleConnection
 
         If Len(strUserID) <= 0 Then
             Return False
@@ -105,7 +101,6 @@ Public Class FRBWeekEnd
     Private Sub GetWeekends()
         Dim ds As DataSet
         Dim dt1 As DataTable
-        Dim Li As ListItem
         Dim iRow As Integer
         Dim StartDte As Date
         Dim EndDte As Date
@@ -146,7 +141,6 @@ Public Class FRBWeekEnd
         Dim cn As System.Data.OracleClient.OracleConnection
         Dim dRead As System.Data.OracleClient.OracleDataReader
         Dim Param As System.Data.OracleClient.OracleParameter
-        Dim sSql, strCallingModule As String
 
         cn = New System.Data.OracleClient.OracleConnection(ProdConnStr)
         cmd = New System.Data.OracleClient.OracleCommand()

@@ -17,7 +17,6 @@ Public Class clsFRBCommon
     ''' </summary>
     Public Shared Function LogError(ByVal strDesc As String, ByVal strCallingModule As String, Optional ByVal strSql As String = "") As Boolean
         Dim strBody As String = String.Empty
-        Dim strError As String = String.Empty
         Dim strErrorHtml As String = String.Empty
 
         strBody = strBody & vbTab & "Date: " & Now & vbCrLf

@@ -204,7 +204,6 @@ Module mUtility
     End Function
 
     Public Function LogGlobalError(ByVal strDesc As String, ByVal strCallingModule As String, Optional ByVal strSql As String = "") As Boolean
-        Dim bError As Boolean
         Dim strError As String = String.Empty
         Dim strErrorHtml As String = String.Empty
 
